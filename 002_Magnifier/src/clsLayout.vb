@@ -83,6 +83,9 @@ Public Class clsLayout
             End If
         End Get
     End Property
+    Public Sub ZoomCursorOffset(ByVal X As Integer, ByVal Y As Integer)
+        _ZoomCursorOffset = New Point(X, Y)
+    End Sub
     Public ReadOnly Property DefaultZoomCursorLocation() As Point
         Get
             Return New Point(ZoomSize.Width / 2, ZoomSize.Height / 2) + _ZoomCursorOffset

@@ -7,6 +7,7 @@ Public Class frmMagnifier
     Dim ImageAttributes As New ImageAttributes
     Dim myLayout As clsLayout
     Dim activeMenu As ContextMenuStrip
+    Dim FixingText As Boolean
 #Region " Form Load Resize "
     Private Sub frmMagnify_Load(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles MyBase.Load
         'load the colormatrix for grayscale colors
@@ -53,7 +54,7 @@ Public Class frmMagnifier
         hotkeyHide.KeyCode = My.Settings.HKKey
         itmHotkey.Text = KeyPressDecoder.KeyPressDecoder.HotKeyString(hotkeyHide.Ctrl, hotkeyHide.Alt, hotkeyHide.Shift, hotkeyHide.WindowsKey, hotkeyHide.KeyCode)
 
-        Me.Opacity = My.Settings.Opacity
+        itmOpacity.Text = My.Settings.Opacity : Me.Opacity = itmOpacity.Text / 100
     End Sub
 #End Region
 
@@ -205,7 +206,7 @@ Public Class frmMagnifier
         My.Settings.HKWin = hotkeyHide.WindowsKey
         My.Settings.HKKey = hotkeyHide.KeyCode
 
-        My.Settings.Opacity = Me.Opacity
+        My.Settings.Opacity = itmOpacity.Text
 
         Me.Close()
     End Sub
@@ -231,11 +232,14 @@ Public Class frmMagnifier
     End Sub
 
     ''' <summary>
-    ''' Assigning Text below raises TextChanged again, so each fix-up re-enters this handler until
-    ''' the text stops changing. The comparisons rely on implicit string-to-number conversion.
+    ''' Assigning Text below raises TextChanged again (under Mono twice, the first time before the
+    ''' new text can be read), so FixingText sends those nested calls back and the fix-ups run once,
+    ''' in order. The comparisons rely on implicit string-to-number conversion.
     ''' Empty, "." or 0 become 1, and anything above 100 becomes 100.
     ''' </summary>
     Private Sub itmZoom_TextChanged(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles itmZoom.TextChanged
+        If FixingText Then Exit Sub
+        FixingText = True
         itmZoom.Text = Regex.Replace(itmZoom.Text, "[^0-9.]", "")
         itmZoom.SelectionStart = itmZoom.Text.Length
         If itmZoom.Text = "" Then itmZoom.Text = 1 : itmZoom.SelectAll()
@@ -243,6 +247,7 @@ Public Class frmMagnifier
         If itmZoom.Text > 100 Then itmZoom.Text = 100 : itmZoom.SelectAll()
         ' TextChanged already fires while the designer sets the initial text, before Load has
         ' created myLayout.
+        FixingText = False
         If myLayout IsNot Nothing Then myLayout.ZoomFactor = itmZoom.Text
     End Sub
 
@@ -251,11 +256,14 @@ Public Class frmMagnifier
     ''' interval of 0 is rejected.
     ''' </summary>
     Private Sub itmRefreshDelay_TextChanged(ByVal sender As Object, ByVal e As System.EventArgs) Handles itmRefreshDelay.TextChanged
+        If FixingText Then Exit Sub
+        FixingText = True
         itmRefreshDelay.Text = Regex.Replace(itmRefreshDelay.Text, "[^0-9]", "")
         itmRefreshDelay.SelectionStart = itmRefreshDelay.Text.Length
         If itmRefreshDelay.Text = "" Then itmRefreshDelay.Text = 100 : itmRefreshDelay.SelectAll()
         If itmRefreshDelay.Text = 0 Then itmRefreshDelay.Text = 100 : itmRefreshDelay.SelectAll()
         If itmRefreshDelay.Text > 10000 Then itmRefreshDelay.Text = 10000 : itmRefreshDelay.SelectAll()
+        FixingText = False
         tmrRepaint.Interval = itmRefreshDelay.Text
     End Sub
 
@@ -264,11 +272,14 @@ Public Class frmMagnifier
     ''' 100, so this box cannot make the window invisible.
     ''' </summary>
     Private Sub itmOpacity_TextChanged(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles itmOpacity.TextChanged
+        If FixingText Then Exit Sub
+        FixingText = True
         itmOpacity.Text = Regex.Replace(itmOpacity.Text, "[^0-9]", "")
         itmOpacity.SelectionStart = itmOpacity.Text.Length
         If itmOpacity.Text = "" Then itmOpacity.Text = 100 : itmOpacity.SelectAll()
         If itmOpacity.Text = 0 Then itmOpacity.Text = 100 : itmOpacity.SelectAll()
         If itmOpacity.Text > 100 Then itmOpacity.Text = 100 : itmOpacity.SelectAll()
+        FixingText = False
         Me.Opacity = itmOpacity.Text / 100
     End Sub
 
@@ -329,7 +340,7 @@ Public Class frmMagnifier
 
 #Region " Context menus "
 
-    Private Sub notifyMenu_Click(ByVal sender As Object, ByVal e As System.Windows.Forms.MouseEventArgs) Handles notifyMenu.Click
+    Private Sub notifyMenu_Click(ByVal sender As Object, ByVal e As System.Windows.Forms.MouseEventArgs) Handles notifyMenu.MouseClick
         ' A right click already opens the menu through the tray icon's ContextMenuStrip, so only a
         ' left click needs handling here.
         If e.Button = Windows.Forms.MouseButtons.Left Then contextNotifyMenu.Show()
@@ -447,7 +458,7 @@ Public Class frmMagnifier
             contextRefreshMenu.Opacity = contextNotifyMenu.Opacity
             contextSizeMenu.Opacity = contextNotifyMenu.Opacity
             contextZoomMenu.Opacity = contextNotifyMenu.Opacity
-            If contextNotifyMenu.Opacity = 0 Then
+            If contextNotifyMenu.Opacity <= 0 Then
                 tmrCloseMenu.Stop()
                 contextNotifyMenu.Close()
                 ' Restored so the menu is fully opaque the next time it opens.
