@@ -1,7 +1,7 @@
 #!/bin/bash
-# Builds everything: the Win32 stand-in (a C library, with the Mono config that maps
-# mdlWin32's seven entry points to it), then Magnifier.sln. "./build.sh test" also runs the tests,
-# which need an X display in DISPLAY.
+# Builds everything: the Win32 stand-in (a C library, with the Mono config that maps mdlWin32's
+# seven entry points to it), then Magnifier.sln. "./build.sh test" then runs the tests under Mono,
+# on the X display in DISPLAY (1280x1024, with a system tray), in a temporary HOME.
 set -e
 cd "$(dirname "$0")"
 out=stubs/Win32/bin
@@ -14,3 +14,10 @@ entries() { local dll=$1; shift; echo "  <dllmap dll=\"$dll\">"; for f; do echo 
   entries gdi32 BitBlt DeleteObject
   echo '</configuration>'; } > $out/mono.config
 dotnet build Magnifier.sln -nologo -v q
+if [ "$1" = test ]; then
+  runner=${NUGET_PACKAGES:-$HOME/.nuget/packages}/xunit.runner.console/2.9.3/tools/net48/xunit.console.exe
+  home=$(mktemp -d)
+  trap 'rm -rf "$home"' EXIT
+  env -u XDG_DATA_HOME -u XDG_CONFIG_HOME HOME="$home" MONO_CONFIG="$PWD/$out/mono.config" \
+    mono --debug "$runner" tests/bin/Debug/net48/Tests.dll -noappdomain
+fi

@@ -42,8 +42,8 @@ Public Class frmMagnifier
 
         Select Case My.Settings.ColorMode
             Case "Normal" : itmNormal.Checked = True
-            Case "Grayscale" : itmGrayscale.Checked = True
-            Case "Invert" : itmInvertColors.Checked = True
+            Case "Grayscale" : itmGrayScale_Click(Nothing, Nothing)
+            Case "Invert" : itmInvertColors_Click(Nothing, Nothing)
             Case Else : itmNormal.Checked = True
         End Select
 
