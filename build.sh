@@ -19,5 +19,9 @@ if [ "$1" = test ]; then
   home=$(mktemp -d)
   trap 'rm -rf "$home"' EXIT
   env -u XDG_DATA_HOME -u XDG_CONFIG_HOME HOME="$home" MONO_CONFIG="$PWD/$out/mono.config" \
-    mono --debug "$runner" tests/bin/Debug/net48/Tests.dll -noappdomain
+    mono --debug "$runner" tests/bin/Debug/net48/Tests.dll -noappdomain | tee "$home/run.log"
+  status=${PIPESTATUS[0]}
+  sed -n 's/.*Total: \([0-9]*\), Errors: \([0-9]*\), Failed: \([0-9]*\), Skipped: \([0-9]*\).*/\1 \2 \3 \4/p' "$home/run.log" |
+    while read -r total errors failed skipped; do echo "$((total - errors - failed - skipped)) passed, $((errors + failed)) failed, $skipped skipped"; done
+  exit "$status"
 fi

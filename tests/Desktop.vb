@@ -1,5 +1,3 @@
-Imports Magnifier
-
 <Assembly: CollectionBehavior(DisableTestParallelization:=True)>
 
 ''' <summary>

@@ -1,5 +1,3 @@
-Imports Decoder = KeyPressDecoder.KeyPressDecoder
-
 ''' <summary>
 ''' The decoder keeps its state in one module, shared with the Magnifier's tests, so each test
 ''' starts from a clean state.

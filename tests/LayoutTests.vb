@@ -1,5 +1,3 @@
-Imports Magnifier
-
 ''' <summary>
 ''' The rules of clsLayout that Magnify, Locked Cursor and the size presets rest on, on the
 ''' 1280x1024 desktop of the X display that .ci/run starts, with the real pointer.

@@ -1,6 +1,3 @@
-Imports System.Reflection
-Imports Magnifier
-
 ''' <summary>
 ''' One test a job of the Magnifier (M1-M12), each on a real frmMagnifier driven through its tray
 ''' menu's items and boxes and its timers, as the user drives it.
