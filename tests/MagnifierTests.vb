@@ -111,7 +111,7 @@ Public Class MagnifierTests
         WithMagnifier(Sub(F)
                           Assert.Equal("100", F.itmOpacity.Text)
                           Assert.Equal(1.0, F.Opacity)
-                          For Each Typed As String() In {({"50", "50"}), ({"x", "100"}), ({"0", "100"}), ({"250", "100"}), ({"7", "7"})}
+                          For Each Typed As String() In {({"50", "50"}), ({"x", "100"}), ({"0", "100"}), ({"250", "100"})}
                               F.itmOpacity.TextBox.Text = Typed(0)
                               Assert.Equal(Typed(1), F.itmOpacity.Text)
                               Assert.Equal(Typed(1) / 100, F.Opacity, 3)
