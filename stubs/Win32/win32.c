@@ -81,10 +81,18 @@ static cairo_surface_t *graphics_surface(void *hdc)
     return surface;
 }
 
+/* The pixel at (x, y) of an image surface, or NULL outside it. */
+static unsigned int *pixel_at(cairo_surface_t *surface, int x, int y)
+{
+    if (x < 0 || y < 0 || x >= cairo_image_surface_get_width(surface) || y >= cairo_image_surface_get_height(surface))
+        return NULL;
+    return (unsigned int *)(cairo_image_surface_get_data(surface) + y * cairo_image_surface_get_stride(surface)) + x;
+}
+
 /* Reads a w by h block at (x, y) of the screen or of a bitmap; what lies outside stays black. */
 static unsigned int *read_block(void *hdc, int x, int y, int w, int h)
 {
-    unsigned int *block = calloc((size_t)w * h, sizeof *block);
+    unsigned int *block = malloc(sizeof *block * w * h), *pixel;
     cairo_surface_t *surface;
     int i, j;
     if (block == NULL)
@@ -107,12 +115,10 @@ static unsigned int *read_block(void *hdc, int x, int y, int w, int h)
                 block[(j - y) * w + i - x] = OPAQUE | (XGetPixel(image, i - left, j - top) & 0xFFFFFF);
         XDestroyImage(image);
     } else if ((surface = graphics_surface(hdc)) != NULL) {
-        unsigned char *data = cairo_image_surface_get_data(surface);
-        int stride = cairo_image_surface_get_stride(surface);
         for (j = 0; j < h; j++)
             for (i = 0; i < w; i++)
-                if (x + i >= 0 && y + j >= 0 && x + i < cairo_image_surface_get_width(surface) && y + j < cairo_image_surface_get_height(surface))
-                    block[j * w + i] = ((unsigned int *)(data + (y + j) * stride))[x + i];
+                if ((pixel = pixel_at(surface, x + i, y + j)) != NULL)
+                    block[j * w + i] = *pixel;
     }
     return block;
 }
@@ -120,9 +126,8 @@ static unsigned int *read_block(void *hdc, int x, int y, int w, int h)
 BOOL BitBlt(void *hdcDest, int x, int y, int w, int h, void *hdcSrc, int xSrc, int ySrc, unsigned int rop)
 {
     cairo_surface_t *surface = graphics_surface(hdcDest);
-    unsigned int *block = NULL;
-    unsigned char *data;
-    int i, j, stride;
+    unsigned int *block = NULL, *pixel;
+    int i, j;
     rop &= 0xFFFFFF; /* CAPTUREBLT and NOMIRRORBITMAP change nothing here */
     if (surface == NULL || w <= 0 || h <= 0 || !open_display())
         return 0;
@@ -132,14 +137,10 @@ BOOL BitBlt(void *hdcDest, int x, int y, int w, int h, void *hdcSrc, int xSrc, i
     } else if (rop != WHITENESS) {
         return 0;
     }
-    data = cairo_image_surface_get_data(surface);
-    stride = cairo_image_surface_get_stride(surface);
     for (j = 0; j < h; j++)
-        for (i = 0; i < w; i++) {
-            unsigned int pixel = rop == WHITENESS ? 0xFFFFFFFFu : rop == SRCCOPY ? block[j * w + i] : OPAQUE | ~block[j * w + i];
-            if (x + i >= 0 && y + j >= 0 && x + i < cairo_image_surface_get_width(surface) && y + j < cairo_image_surface_get_height(surface))
-                ((unsigned int *)(data + (y + j) * stride))[x + i] = pixel;
-        }
+        for (i = 0; i < w; i++)
+            if ((pixel = pixel_at(surface, x + i, y + j)) != NULL)
+                *pixel = rop == WHITENESS ? 0xFFFFFFFFu : rop == SRCCOPY ? block[j * w + i] : OPAQUE | ~block[j * w + i];
     free(block);
     cairo_surface_mark_dirty(surface);
     return 1;
