@@ -5,11 +5,11 @@
 cd "$(dirname "$0")"
 if [ -z "$DISPLAY" ]; then
   export DISPLAY=:99
-  Xvfb :99 -screen 0 1280x1024x24 & pids=$!
+  Xvfb :99 -screen 0 1280x1024x24 & xvfb=$!
   sleep 1
-  trayer --edge bottom --align right & pids="$pids $!"
+  trayer --edge bottom --align right & tray=$!
 fi
 MONO_CONFIG=$PWD/stubs/Win32/bin/mono.config mono 002_Magnifier/src/bin/Debug/net48/Magnifier.exe "$@"
 rc=$?
-[ -n "$pids" ] && kill $pids
+[ -n "$xvfb" ] && { kill $tray; wait $tray; kill $xvfb; wait $xvfb; } 2>/dev/null
 exit $rc

@@ -208,6 +208,7 @@ Public Class frmMagnifier
 
         My.Settings.Opacity = itmOpacity.Text
 
+        notifyMenu.Visible = False
         Me.Close()
     End Sub
 
