@@ -222,7 +222,8 @@ Public Class MagnifierTests
                           KeyDownIn(F.itmHotkey, Keys.ControlKey, Keys.Menu, Keys.H)
                           F.contextHotkeyMenu.Close()
                           F.itmExit.PerformClick()
-                          Assert.True(F.IsDisposed)
+                          ' The tray icon is hidden too, or Mono's finalizer trips over it once the process ends.
+                          Assert.True(F.IsDisposed And Not F.notifyMenu.Visible)
                       End Sub)
         ' What My.Application does when the main form has closed; Reload reads it back from disk.
         Magnifier.My.MySettings.Default.Save()
