@@ -222,8 +222,8 @@ Public Class MagnifierTests
                           KeyDownIn(F.itmHotkey, Keys.ControlKey, Keys.Menu, Keys.H)
                           F.contextHotkeyMenu.Close()
                           F.itmExit.PerformClick()
-                          ' The tray icon is hidden too, or Mono's finalizer trips over it once the process ends.
-                          Assert.True(F.IsDisposed And Not F.notifyMenu.Visible)
+                          ' The tray icon is hidden and the text box menus disposed too, or Mono's finalizer trips over them once the process ends.
+                          Assert.True(F.IsDisposed And Not F.notifyMenu.Visible And F.itmOpacity.IsDisposed And F.itmZoom.IsDisposed And F.itmRefreshDelay.IsDisposed And F.itmHotkey.IsDisposed)
                       End Sub)
         ' What My.Application does when the main form has closed; Reload reads it back from disk.
         Magnifier.My.MySettings.Default.Save()

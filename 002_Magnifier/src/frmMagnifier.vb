@@ -209,6 +209,7 @@ Public Class frmMagnifier
         My.Settings.Opacity = itmOpacity.Text
 
         notifyMenu.Visible = False
+        contextOpacityMenu.Dispose() : contextZoomMenu.Dispose() : contextRefreshMenu.Dispose() : contextHotkeyMenu.Dispose()
         Me.Close()
     End Sub
 
