@@ -42,9 +42,7 @@ static Display *display;
 static char screen_dc;                 /* the one device context on the whole screen */
 static void *cursor;                   /* the current cursor's bitmap, replaced when it changes */
 static unsigned long cursor_serial;
-static int cursor_xhot, cursor_yhot, cursor_width, cursor_height;
-static unsigned int *cursor_pixels;    /* its ARGB pixels, for the bitmaps GetIconInfo hands out */
-static void *handed_out[16];           /* bitmaps from GetIconInfo that DeleteObject frees */
+static int cursor_xhot, cursor_yhot;
 
 static Display *open_display(void)
 {
@@ -176,12 +174,9 @@ BOOL GetCursorInfo(CURSORINFO *info)
         }
         if (cursor != NULL)
             GdipDisposeImage(cursor);
-        free(cursor_pixels);
-        cursor_pixels = pixels;
         cursor = new_bitmap(image->width, image->height, pixels);
+        free(pixels);
         cursor_serial = image->cursor_serial;
-        cursor_width = image->width;
-        cursor_height = image->height;
         cursor_xhot = image->xhot;
         cursor_yhot = image->yhot;
     }
@@ -193,47 +188,20 @@ BOOL GetCursorInfo(CURSORINFO *info)
     return cursor != NULL;
 }
 
-static BOOL hand_out(void **slot, void *bitmap)
-{
-    int i;
-    for (i = 0; i < 16 && bitmap != NULL; i++)
-        if (handed_out[i] == NULL) {
-            handed_out[i] = *slot = bitmap;
-            return 1;
-        }
-    if (bitmap != NULL)
-        GdipDisposeImage(bitmap);
-    return 0;
-}
-
+/* No GDI objects are made here (GetIconInfo hands out none), so there is nothing to delete. */
 BOOL DeleteObject(void *object)
 {
-    int i;
-    for (i = 0; i < 16; i++)
-        if (object != NULL && handed_out[i] == object) {
-            handed_out[i] = NULL;
-            return GdipDisposeImage(object) == 0;
-        }
     return 0;
 }
 
+/* The hotspot only: the form deletes hbmMask and hbmColor unread, so none are made. */
 BOOL GetIconInfo(void *icon, ICONINFO *info)
 {
-    unsigned int *mask;
-    int i, n = cursor_width * cursor_height;
-    if (icon == NULL || icon != cursor || info == NULL || (mask = malloc(sizeof *mask * n)) == NULL)
+    if (icon == NULL || icon != cursor || info == NULL)
         return 0;
-    /* the AND mask: black where the cursor is drawn, white where the screen shows through */
-    for (i = 0; i < n; i++)
-        mask[i] = cursor_pixels[i] >> 24 ? OPAQUE : 0xFFFFFFFFu;
     info->fIcon = 0;
     info->xHotspot = cursor_xhot;
     info->yHotspot = cursor_yhot;
     info->hbmMask = info->hbmColor = NULL;
-    i = hand_out(&info->hbmMask, new_bitmap(cursor_width, cursor_height, mask))
-        && hand_out(&info->hbmColor, new_bitmap(cursor_width, cursor_height, cursor_pixels));
-    if (!i)
-        DeleteObject(info->hbmMask);
-    free(mask);
-    return i;
+    return 1;
 }
