@@ -29,6 +29,8 @@ Public Class KeyPressDecoderTests
     <Fact>
     Public Sub K2_HotKeyStringFromTheHeldKeys()
         Assert.Equal("[No Key Pressed]", Decoder.HotKeyString())
+        Decoder.KeyDown(Keys.B)
+        Assert.Equal("B", Decoder.HotKeyString()) ' no modifier held: the key alone
         For Each Key As Keys In {Keys.B, Keys.ShiftKey, Keys.LWin, Keys.Menu, Keys.ControlKey, Keys.A}
             Decoder.KeyDown(Key)
         Next
@@ -43,6 +45,7 @@ Public Class KeyPressDecoderTests
         Assert.Equal("Ctrl+Shift+H", Decoder.HotKeyString(True, False, True, False, Keys.H))
         Assert.Equal("Alt+Win+F1", Decoder.HotKeyString(False, True, False, True, Keys.F1))
         Assert.Equal("[No Key Pressed]", Decoder.HotKeyString(False, False, False, False, Keys.None))
+        Assert.Equal("H", Decoder.HotKeyString(False, False, False, False, Keys.H))
         Assert.Equal("Alt", Decoder.ToString())
     End Sub
 

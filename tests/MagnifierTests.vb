@@ -84,7 +84,7 @@ Public Class MagnifierTests
     Public Sub M3_ZoomBoxTakesDigitsAndDotsFromOneToHundredAndTheViewFollows()
         Using Pattern As Form = ShowPattern(New Rectangle(600, 300, 400, 400))
             WithMagnifier(Sub(F)
-                              For Each Typed As String() In {({"abc", "1"}), ({"", "1"}), ({".", "1"}), ({"0", "1"}), ({"250", "100"}), ({"1.5x", "1.5"})}
+                              For Each Typed As String() In {({"abc", "1"}), ({"", "1"}), ({".", "1"}), ({"0", "1"}), ({"250", "100"}), ({"1.5x", "1.5"}), ({"1.2.3", "1.23"})}
                                   F.itmZoom.TextBox.Text = Typed(0)
                                   Assert.Equal(Typed(1), F.itmZoom.Text)
                               Next

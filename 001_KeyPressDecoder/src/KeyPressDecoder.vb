@@ -87,7 +87,7 @@ Public Module KeyPressDecoder
         ' With no modifier and no other key held, Keys.None is listed and renders as "[No Key
         ' Pressed]".
         If Keycodes.Count = 0 And PressedKey = Keys.None Then Keycodes.Add(PressedKey) 'else remans 0 this is our hotkey
-        If Keycodes.Count > 0 And Not PressedKey = Keys.None Then Keycodes.Add(PressedKey) 'else remans 0 this is our hotkey
+        If Not PressedKey = Keys.None Then Keycodes.Add(PressedKey) 'else remans 0 this is our hotkey
         Return HotKeyStringBuilder(Keycodes)
     End Function
 
@@ -101,7 +101,7 @@ Public Module KeyPressDecoder
         If Shift Then Keycodes.Add(Keys.ShiftKey)
         If Win Then Keycodes.Add(Keys.LWin)
         If Keycodes.Count = 0 And Key = Keys.None Then Keycodes.Add(Key) 'else remans 0 this is our hotkey
-        If Keycodes.Count > 0 And Not Key = Keys.None Then Keycodes.Add(Key) 'else remans 0 this is our hotkey
+        If Not Key = Keys.None Then Keycodes.Add(Key) 'else remans 0 this is our hotkey
         Return HotKeyStringBuilder(Keycodes)
     End Function
 

@@ -64,6 +64,8 @@ Public Class frmMagnifier
         ' While attached, the window is moved to the layout's position on every tick. While
         ' detached, it stays where the user left it.
         If Not itmDetach.Checked Then Me.Location = myLayout.Location
+        ' Minimized, the client area is empty and there is nothing to capture into.
+        If Me.ClientSize.Width = 0 Or Me.ClientSize.Height = 0 Then Exit Sub
         ' The cursor is merged into the unscaled capture so that it is magnified along with the
         ' screen.
         Dim bmpScreen As Bitmap = CaptureDesktop()
@@ -237,12 +239,12 @@ Public Class frmMagnifier
     ''' Assigning Text below raises TextChanged again (under Mono twice, the first time before the
     ''' new text can be read), so FixingText sends those nested calls back and the fix-ups run once,
     ''' in order. The comparisons rely on implicit string-to-number conversion.
-    ''' Empty, "." or 0 become 1, and anything above 100 becomes 100.
+    ''' Only the first '.' is kept. Empty, "." or 0 become 1, and anything above 100 becomes 100.
     ''' </summary>
     Private Sub itmZoom_TextChanged(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles itmZoom.TextChanged
         If FixingText Then Exit Sub
         FixingText = True
-        itmZoom.Text = Regex.Replace(itmZoom.Text, "[^0-9.]", "")
+        itmZoom.Text = Regex.Replace(itmZoom.Text, "[^0-9.]|(?<=\..*)\.", "")
         itmZoom.SelectionStart = itmZoom.Text.Length
         If itmZoom.Text = "" Then itmZoom.Text = 1 : itmZoom.SelectAll()
         If itmZoom.Text = "." OrElse itmZoom.Text = 0 Then itmZoom.Text = 1 : itmZoom.SelectAll()
