@@ -134,9 +134,9 @@ Public Class frmMagnifier
         ' GetCursorInfo fails unless cbSize is set before the call.
         iCursor.cbSize = Marshal.SizeOf(iCursor)
         If GetCursorInfo(iCursor) Then
-            ' CURSOR_SHOWING. A hidden cursor, or any failing call, returns Nothing, and the
-            ' capture is then drawn without a cursor.
-            If iCursor.flags = 1 Then
+            ' A hidden cursor, or any failing call, returns Nothing, and the capture is then
+            ' drawn without a cursor.
+            If iCursor.flags = CursorFlags.CURSOR_SHOWING Then
                 If GetIconInfo(iCursor.hCursor, iInfo) Then
                     ' Shifts the drawn image so its hotspot lands on the pointer. A hotspot at
                     ' (10,10) gives an offset of (-10,-10).
