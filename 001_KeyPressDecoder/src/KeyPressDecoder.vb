@@ -25,9 +25,8 @@ Public Module KeyPressDecoder
         Set(ByVal value As String)
             ' Only the first two characters are used, so "[]" gives "[Ctrl]+[A]". A value shorter
             ' than two characters throws IndexOutOfRangeException.
-            Dim Temp() As Char = value
-            _KeyWrapper(0) = Temp(0)
-            _KeyWrapper(1) = Temp(1)
+            _KeyWrapper(0) = value(0)
+            _KeyWrapper(1) = value(1)
         End Set
     End Property
 

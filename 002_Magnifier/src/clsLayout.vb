@@ -124,8 +124,7 @@ Public Class clsLayout
     End Property
     Public ReadOnly Property ZoomArea() As Rectangle
         Get
-            Dim DefaultPoint As New Point(0, 0)
-            Return New Rectangle(DefaultPoint, ZoomSize)
+            Return New Rectangle(New Point(0, 0), ZoomSize)
         End Get
     End Property
     Public WriteOnly Property BoxSize() As Size
@@ -159,7 +158,6 @@ Public Class clsLayout
     ''' The setter only keeps one padding.
     ''' </summary>
     Private Sub ScreenMarginAdjustment()
-        Dim MouseLocationString = MouseLocation()
         If Not (_BoxLocationXLocked) Then
             If MouseLocation.Contains("L") Then
                 If _BoxLocation.X - (BoxPadding.Width * 2) < _ULScreen.X Then _BoxLocation.X = _ULScreen.X + (BoxPadding.Width * 2)

@@ -11,11 +11,7 @@ Public Class frmMagnifier
 #Region " Form Load Resize "
     Private Sub frmMagnify_Load(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles MyBase.Load
         'load the colormatrix for grayscale colors
-        Dim myColorMatrix() As Single = {0.3, 0.3, 0.3, 0, 0}, myColorMatrix1() As Single = {0.59, 0.59, 0.59, 0, 0}, myColorMatrix2() As Single = {0.11, 0.11, 0.11, 0, 0}
-        Dim myColorMatrix3() As Single = {0, 0, 0, 1, 0}, myColorMatrix4() As Single = {0, 0, 0, 0, 1}
-        Dim myColorMatrixArray(4)() As Single
-        myColorMatrixArray(0) = myColorMatrix : myColorMatrixArray(1) = myColorMatrix1 : myColorMatrixArray(2) = myColorMatrix2 : myColorMatrixArray(3) = myColorMatrix3 : myColorMatrixArray(4) = myColorMatrix4
-        Dim cm As New ColorMatrix(myColorMatrixArray)
+        Dim cm As New ColorMatrix(New Single()() {New Single() {0.3, 0.3, 0.3, 0, 0}, New Single() {0.59, 0.59, 0.59, 0, 0}, New Single() {0.11, 0.11, 0.11, 0, 0}, New Single() {0, 0, 0, 1, 0}, New Single() {0, 0, 0, 0, 1}})
         ImageAttributes.SetColorMatrix(cm)
         ' Must exist before the size presets below, which read ScreenSize. Setting itmZoom.Text
         ' later updates its ZoomFactor through TextChanged.
