@@ -360,14 +360,14 @@ Public Module KeyPressDecoder
             End If
         Next
         ReDim _PressedKeys(-1)                          ' reset the array
-        For Each SortI As Object In KeySorting.Keys
+        For Each KeyCode As Object In KeySorting.Keys
             ' Sort values must be unique. If a weight makes one key's value equal another pressed
             ' key's value, Add throws ArgumentException: Ctrl (17) weighted 48 collides with A
             ' (65).
-            KeyLookUp.Add(KeySorting(SortI), SortI)     ' create an index of which real key code is home to the sort code
+            KeyLookUp.Add(KeySorting(KeyCode), KeyCode)     ' create an index of which real key code is home to the sort code
         Next
-        For Each Origi As Integer In KeyLookUp.Keys     ' add all index value to out sorted list
-            SortingList.Add(Origi)
+        For Each SortValue As Integer In KeyLookUp.Keys     ' add all index value to out sorted list
+            SortingList.Add(SortValue)
         Next
         SortingList.Sort()      ' sort the list lowest to highest
         For Each s As Integer In SortingList            ' for each number in order => convert back to real value from sort values
