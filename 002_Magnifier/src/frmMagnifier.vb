@@ -73,12 +73,7 @@ Public Class frmMagnifier
     End Sub
 
     Private Sub RepaintMagnifier(ByRef screenBMP As Bitmap)
-        Dim gMagnifier As Graphics = Me.CreateGraphics, gScreen As Graphics
-        gScreen = Graphics.FromImage(screenBMP)
-        gScreen.SmoothingMode = SmoothingMode.HighSpeed
-        gScreen.CompositingQuality = CompositingQuality.HighSpeed
-        gScreen.PixelOffsetMode = PixelOffsetMode.HighSpeed
-        gScreen.InterpolationMode = InterpolationMode.Low
+        Dim gMagnifier As Graphics = Me.CreateGraphics
         gMagnifier.SmoothingMode = SmoothingMode.HighSpeed
         gMagnifier.CompositingQuality = CompositingQuality.HighSpeed
         gMagnifier.PixelOffsetMode = PixelOffsetMode.HighSpeed
